@@ -34,7 +34,7 @@ Public NotInheritable Class BelrenorShowPage
     End Sub
 
     ' Spielt die Sounddatei nach dem Verlassen nicht weiter
-    Private Sub BelrenorShowPage_Unloaded(sender As Object, e As RoutedEventArgs)
+    Private Sub BelrenorShowPage_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
         MediaElement1.Stop()
     End Sub
 

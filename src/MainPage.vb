@@ -64,7 +64,7 @@ Public NotInheritable Class MainPage
     '
     ' Invoked in response to changes on the belrenorListBox selection.
     '
-    Private Sub belrenorListBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    Private Sub belrenorListBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles belrenorListBox.SelectionChanged
         ' Save needs both a picture and a recording. Either list losing its selection disables
         ' it again.
         If Me.belrenorListBox.SelectedIndex >= 0 AndAlso Me.wavListBox.SelectedIndex >= 0 Then
@@ -74,7 +74,7 @@ Public NotInheritable Class MainPage
         End If
     End Sub
 
-    Private Sub wavListBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    Private Sub wavListBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles wavListBox.SelectionChanged
         ' Kept identical to the picture list's handler so the Save state does not depend on
         ' which list changed last.
         If Me.belrenorListBox.SelectedIndex >= 0 AndAlso Me.wavListBox.SelectedIndex >= 0 Then
@@ -86,7 +86,7 @@ Public NotInheritable Class MainPage
 #End Region
 
 #Region "OnActivated"
-    Private Sub backButton_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub backButton_Click(sender As Object, e As RoutedEventArgs) Handles backButton.Click
         '
         ' Back to showing only the start bar.
         '
@@ -97,12 +97,13 @@ Public NotInheritable Class MainPage
     '
     ' Navigate to BelrenorShowPage, where the saved Belrenor will be displayed.
     '
-    Private Sub openButton_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub openButton_Click(sender As Object, e As RoutedEventArgs) Handles openButton.Click
         '
         ' Reset the Frame visibility, which was changed on backButton_Click()
         ' Show the new Belrenor
         '
         Me.myFrame.Visibility = Windows.UI.Xaml.Visibility.Visible
+        Me.backButton.IsEnabled = True
         Me.myFrame.Navigate(GetType(BelrenorShowPage), Nothing)
 
     End Sub
@@ -181,7 +182,7 @@ Public NotInheritable Class MainPage
     ' Save the Belrenor object in belrenorXML
     ' Navigate to BelrenorShowPage to display it
     '
-    Private Async Sub saveButton_Click(sender As Object, e As RoutedEventArgs)
+    Private Async Sub saveButton_Click(sender As Object, e As RoutedEventArgs) Handles saveButton.Click
         '
         ' Show the frame
         '
