@@ -251,6 +251,8 @@ Public NotInheritable Class MainPage
         ' Navigate to BelrenorShowPage to display the Belrenor
         '
         Me.backButton.IsEnabled = True
+        ' The file now exists, so Open can show it again after Back.
+        Me.openButton.IsEnabled = True
         ' Nothing is passed along, so BelrenorShowPage receives no reference to the pairing
         ' just saved.
         Me.myFrame.Navigate(GetType(BelrenorShowPage), Nothing)
