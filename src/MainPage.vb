@@ -199,9 +199,9 @@ Public NotInheritable Class MainPage
 
 
         ' Create a new belrenor XML doc
-        Dim document As New XElement(XName.Get("Belrenor", ""))
+        Dim document As New XElement("Belrenor")
 
-        Dim imageElement As New XElement(XName.Get("Image", ""))
+        Dim imageElement As New XElement("Image")
 
         '
         ' add the Image element and filename to XDoc
@@ -212,7 +212,7 @@ Public NotInheritable Class MainPage
         '
         ' add the Wav element and sound filename to XDoc
         '
-        Dim sound As New XElement(XName.Get("Wav", ""))
+        Dim sound As New XElement("Wav")
         ' Adding a string places it as the element's text content.
         sound.Add(wavSelectedFile)
         document.Add(sound)
