@@ -222,10 +222,9 @@ Public NotInheritable Class MainPage
         ' This persists the Belrenor object
         '
         ' Transform the XDoc to a string
-        Dim clonedDocument = XElement.Parse(document.ToString())
         ' XElement.ToString writes no XML declaration, so the file holds only the Belrenor
         ' element.
-        Dim xdocToString As String = clonedDocument.ToString()
+        Dim xdocToString As String = document.ToString()
 
 
         Dim myPictures As StorageFolder = KnownFolders.PicturesLibrary
